@@ -467,7 +467,24 @@ Public Class CsMdraf
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
     Public Function DRAW_Taper() As Boolean
-        Return False
+        Dim MDApp As Object = GetAppObj()
+        Dim MDDoc As Object = MDApp.ActiveDocument
+        Dim mdDB As Object = MDDoc.DB
+        Dim x As Double
+        Dim y As Double
+        SetStber("配置点を指示", "配置位置を指定してください", "勾配テーパ", "勾配テーパ")
+        If MDDoc.OpGetPoint(x, y) <> 1 Then
+            MDDoc.OpToDefault()
+            Return False
+        End If
+        ' The triangle that Calc_TX2 left, moved to the picked point, and the text past its long side.
+        mdDB.putLine(x + simP1.X, y + simP1.Y, x + simP2.X, y + simP2.Y)
+        mdDB.putLine(x + simP2.X, y + simP2.Y, x + simP3.X, y + simP3.Y)
+        mdDB.putLine(x + simP3.X, y + simP3.Y, x + simP1.X, y + simP1.Y)
+        mdDB.putString(x + simP2.X + G_ww / 2, y + simP2.Y, fmMain.TX1.Text)
+        MDDoc.ReDrawAll()
+        MDDoc.OpToDefault()
+        Return True
     End Function
 #Enable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
