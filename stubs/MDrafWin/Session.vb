@@ -264,7 +264,12 @@ Public Class Session
                 Case "TEXT", "LEADER", "BALLOON"
                     sb.Append(" " & Num(e.H) & " " & Num(e.W) & " " & e.Str)
                 Case "LINE", "CIRCLE"
-                    sb.AppendFormat(" color={0} pen={1} ltype={2} layer={3}", e.Color, e.Pen, e.LType, e.Layer)
+                    ' Attributes other than 1 (the default) follow as key=value.
+                    Dim attrs() As Integer = {e.Color, e.Pen, e.LType, e.Layer}
+                    Dim keys() As String = {"color", "pen", "ltype", "layer"}
+                    For i As Integer = 0 To 3
+                        If attrs(i) <> 1 Then sb.Append(" " & keys(i) & "=" & attrs(i))
+                    Next
             End Select
             sb.Append(vbLf)
             If e.Kind = "SYMBOL" Then
