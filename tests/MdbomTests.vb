@@ -36,6 +36,14 @@ Public Class MdbomTests
     End Sub
 
     <Fact>
+    Public Sub WritesAOneColumnTable()
+        Host.Start("TEXT 10 10 3.5 3.5 A|TEXT 10 0 3.5 3.5 B", "0 -5|100 30")
+        Dim csv As String = SaveTableAsCsv(New List(Of String))
+        MdMain.Main({})
+        Assert.Equal({"A", "B"}, File.ReadAllLines(csv))
+    End Sub
+
+    <Fact>
     Public Sub SeprSeparatesEverySymbol()
         Host.Start("SYMBOL 0 0|LINE 0 0 10 0|CIRCLE 5 5 2|END|LINE 20 20 30 30|SYMBOL 50 0|TEXT 50 0 3.5 3.5 A|END", "")
         Host.WhenShown(Of Form1)(Sub(f)

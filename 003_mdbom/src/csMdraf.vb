@@ -633,11 +633,11 @@ Public Class CsMdraf
                             bt4(I).P1.Y = bT5(I).P1.Y
                             If bT5.Length - 1 > 0 Then
                                 bt4(I).P2.X = bT5(I).P2.X + (bT5(I).W2 * 1)
+                                bt4(I).P2.Y = bT5(I + 1).P1.Y
                             Else
                                 bt4(I).P2.X = bT5(I).P2.X + bT5(I).W
                             End If
 
-                            bt4(I).P2.Y = bT5(I + 1).P1.Y
                             bt4(I).W = bT5(I).W
                         Else
                             bt4(I).P1.X = bT5(I - 1).P2.X + (bT5(I - 1).W2 * 1)
