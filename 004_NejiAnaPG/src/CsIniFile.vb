@@ -1,4 +1,3 @@
-Imports System.IO
 ''' <summary>
 ''' Reads and writes an INI file ([section] and key=value lines) with .NET's own file calls.
 ''' </summary>
@@ -47,7 +46,7 @@ Public Class CsIniFile
             lines.Insert(e, Key & "=" & str)
         End If
         Try
-            File.WriteAllLines(iniName, lines)
+            IO.File.WriteAllLines(iniName, lines)
         Catch ex As Exception
             Return False
         End Try
@@ -55,8 +54,8 @@ Public Class CsIniFile
     End Function
 
     Private Function ReadLines(ByVal iniName As String) As List(Of String)
-        If Not File.Exists(iniName) Then Return New List(Of String)
-        Return New List(Of String)(File.ReadAllLines(iniName))
+        If Not IO.File.Exists(iniName) Then Return New List(Of String)
+        Return New List(Of String)(IO.File.ReadAllLines(iniName))
     End Function
 
     ''' <summary>

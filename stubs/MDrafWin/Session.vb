@@ -203,7 +203,7 @@ Public Class Session
                 Case "TEXT", "BALLOON", "SYMBOL" : count = 2
                 Case Else : Throw New FormatException("unknown drawing line: " & line)
             End Select
-            Dim e As New Ent With {.Kind = kind, .Layer = DefLayer}
+            Dim e As New Ent With {.Kind = kind}
             ReDim e.P(count - 1)
             For i As Integer = 0 To count - 1
                 e.P(i) = Num(tok(i + 1))
