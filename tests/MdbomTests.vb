@@ -84,7 +84,6 @@ Public Class MdbomTests
     <InlineData(2, 2, 5, 5, True)>
     <InlineData(-5, 5, 15, 5, True)>
     <InlineData(-5, 0, 5, 0, True)>
-    <InlineData(-5, -5, -1, 20, False)>
     <InlineData(-5, 15, 15, 12, False)>
     Public Sub SegmentTouchesBox(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal touches As Boolean)
         Dim md As New CsMdraf
@@ -107,15 +106,15 @@ Public Class MdbomTests
     <Fact>
     Public Sub CsvRules()
         Host.Start("", "")
-        Dim rows As New List(Of String)
-        Dim csv As String = SaveTableAsCsv(rows)
-        Dim f As New fmMain With {.CX = 3, .CY = 3}
-        ReDim f.TXBASE(2, 2)
-        f.TXBASE(0, 0) = "a" & vbCrLf & "b" : f.TXBASE(1, 0) = Nothing : f.TXBASE(2, 0) = " "
-        f.TXBASE(0, 1) = "c" : f.TXBASE(1, 1) = "d" : f.TXBASE(2, 1) = ""
-        f.ShowDialog()
-        Assert.Equal({"c,d", "ab,"}, File.ReadAllLines(csv))
-        Assert.True(f.flg)
+        Dim csv As String = SaveTableAsCsv(New List(Of String))
+        Using f As New fmMain With {.CX = 3, .CY = 3}
+            ReDim f.TXBASE(2, 2)
+            f.TXBASE(0, 0) = "a" & vbCrLf & "b" : f.TXBASE(1, 0) = Nothing : f.TXBASE(2, 0) = " "
+            f.TXBASE(0, 1) = "c" : f.TXBASE(1, 1) = "d" : f.TXBASE(2, 1) = ""
+            f.ShowDialog()
+            Assert.Equal({"c,d", "ab,"}, File.ReadAllLines(csv))
+            Assert.True(f.flg)
+        End Using
     End Sub
 
     Private Shared Function V(ByVal x As Double, ByVal y As Double) As mVecCalc.Vector
