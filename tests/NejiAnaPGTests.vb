@@ -7,12 +7,12 @@ Public Class NejiAnaPGTests
     ''' <summary>
     ''' A form loaded from a new INI file, set to M10 x 1.5 and the given picks.
     ''' </summary>
-    Private Shared Function Open(ByVal picks As String, Optional ByVal hostRunning As Boolean = True) As fmMain
+    Private Shared Function Open(ByVal picks As String, Optional ByVal hostRunning As Boolean = True, Optional ByVal size As String = "M10") As fmMain
         File.Delete(New CsIniCreate().INIFILE)
         Host.Start("", picks, hostRunning)
         Dim f As New fmMain
         f.Show()
-        f.CB2.SelectedItem = "M10"
+        If size IsNot Nothing Then f.CB2.SelectedItem = size
         Return f
     End Function
 
@@ -110,7 +110,8 @@ Public Class NejiAnaPGTests
 
     <Fact>
     Public Sub SizeAndPitchLookups()
-        Using f As fmMain = Open("")
+        Using f As fmMain = Open("", size:=Nothing)
+            Assert.Equal({"M3", "0.5", "3", "2.459"}, {f.CB2.Text, f.CB5.Text, f.TX2.Text, f.TX3.Text})
             Dim pitches As List(Of Double) = Nothing
             Assert.True(f.GET_PITCH("M3", pitches))
             Assert.Equal({0.5, 0.35}, pitches)
@@ -119,7 +120,8 @@ Public Class NejiAnaPGTests
             Assert.True(f.GET_MDSIZE("M24", "3", md))
             Assert.Equal(20.752, md.D1)
             Assert.False(f.GET_MDSIZE("M24", "0.5", md))
-            ' A new pitch fills D and D1 from the table.
+            ' A new size or pitch fills D and D1 from the table.
+            f.CB2.SelectedItem = "M10"
             f.CB5.SelectedItem = "1"
             Assert.Equal({"10", "8.917"}, {f.TX2.Text, f.TX3.Text})
         End Using
