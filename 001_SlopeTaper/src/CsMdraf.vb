@@ -47,7 +47,7 @@ Public Class CsMdraf
     ''' </summary>
     Public Function GetAppObj()
         Dim app As Object
-        app = GetObject("", "MDrafWin.Application")
+        app = GetObject(, "MDrafWin.Application")
         GetAppObj = app
     End Function
 #Enable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。

@@ -17,7 +17,7 @@ Public Class Form1
     '****************************************************************************
     Public Function GetAppObj() As Object
         ' Binds to the running CAD application through its COM ProgID.
-        GetAppObj = GetObject("", "MDrafWin.Application")
+        GetAppObj = GetObject(, "MDrafWin.Application")
     End Function
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load

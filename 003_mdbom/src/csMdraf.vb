@@ -38,12 +38,12 @@ Public Class CsMdraf
     End Structure
 #End Region
     ''' <summary>
-    ''' Passing an empty path, rather than omitting it, makes GetObject create an object of the
-    ''' class instead of fetching the active one. Every member below uses the late-bound result.
+    ''' Omitting the path makes GetObject fetch the running application, with its open drawing,
+    ''' instead of creating a new one. Every member below uses the late-bound result.
     ''' </summary>
     Public Function GetAppObj()
         Dim mdApp
-        mdApp = GetObject("", "MDrafWin.Application")
+        mdApp = GetObject(, "MDrafWin.Application")
         Return mdApp
     End Function
     ''' <summary>

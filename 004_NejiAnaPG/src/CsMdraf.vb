@@ -24,7 +24,7 @@ Public Class CsMdraf
     Private F_Wari As Boolean
     Const PI As Double = 3.14159265358973
     Public Function GetAppObj() As Object
-        Return GetObject("", "MDrafWin.Application")
+        Return GetObject(, "MDrafWin.Application")
     End Function
     Private Function RoundDown(ByVal X As Double, ByVal s As Integer) As Double
         Dim sp As Double = 10 ^ Math.Abs(s)

@@ -24,7 +24,7 @@ Public Class CsMdraf
     Private Const PI As Double = 3.14159265358973
 
     Private Function GetAppObj() As Object
-        GetAppObj = GetObject("", "MDrafWin.Application")
+        GetAppObj = GetObject(, "MDrafWin.Application")
     End Function
 
     '///////////////////////////////////////////////////////////////////////////

@@ -6,11 +6,28 @@ Imports System.Runtime.InteropServices
 
 <ProgId("MDrafWin.Application")>
 Public Class MDrafApplication
+    ''' <summary>
+    ''' False for an instance that GetObject("", ...) or CreateObject made: a new host with no
+    ''' document open. GetObject with no path gives the running host (see GetObjectPrefix).
+    ''' </summary>
+    Private Running As Boolean
+
     Public ReadOnly Property ActiveDocument As Object
         Get
+            If Not Running Then Return Nothing
             Return New Document
         End Get
     End Property
+
+    ''' <summary>
+    ''' Harmony prefix on Interaction.GetObject, whose Mono form finds no running object: with no
+    ''' path and this ProgId, the running host while its window is open; else GetObject goes on.
+    ''' </summary>
+    Friend Shared Function GetObjectPrefix(ByVal PathName As String, ByVal [Class] As String, ByRef __result As Object) As Boolean
+        If PathName IsNot Nothing OrElse [Class] <> "MDrafWin.Application" OrElse User32.FindWindow("MDSpt04MainClass", Nothing) = 0 Then Return True
+        __result = New MDrafApplication With {.Running = True}
+        Return False
+    End Function
 
     Public Property Enable As Boolean
         Get

@@ -1,7 +1,7 @@
 ' STAND-IN: not user32. A managed window table with the host's main window and its MDIClient
 ' child, and the user32 functions that the parts call, working on that table. Install redirects
-' the parts' calls to user32 here (there is no user32.dll under Mono, see shared/notes.md) and lets
-' Marshal.ReleaseComObject accept the stand-in's objects.
+' the parts' calls to user32 here (there is no user32.dll under Mono, see shared/notes.md), lets
+' Marshal.ReleaseComObject accept the stand-in's objects, and GetObject find the running host.
 Imports System.Reflection
 Imports System.Reflection.Emit
 Imports System.Runtime.InteropServices
@@ -167,6 +167,7 @@ Public Class User32
     Public Shared Sub Install(ByVal ParamArray assemblies() As Assembly)
         If Patched.Count = 0 Then
             Harmony.Patch(GetType(Marshal).GetMethod("ReleaseComObject"), prefix:=New HarmonyMethod(GetType(User32).GetMethod("ReleasePrefix", BindingFlags.Static Or BindingFlags.NonPublic)))
+            Harmony.Patch(GetType(Interaction).GetMethod("GetObject"), prefix:=New HarmonyMethod(GetType(MDrafApplication).GetMethod("GetObjectPrefix", BindingFlags.Static Or BindingFlags.NonPublic)))
         End If
         Dim transpiler As New HarmonyMethod(GetType(User32).GetMethod("Transpiler", BindingFlags.Static Or BindingFlags.NonPublic))
         For Each asm As Assembly In assemblies
