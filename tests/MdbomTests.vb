@@ -100,8 +100,9 @@ Public Class MdbomTests
     End Sub
 
     ''' <summary>
-    ''' An empty cell is an empty field, line breaks in a cell go, the top row is dropped when it
-    ''' is blank, and so is a last column that is blank in every row.
+    ''' An empty cell is an empty field, a cell with a comma or quote is quoted, line breaks in a
+    ''' cell go, the top row is dropped when it is blank, and so is a last column that is blank in
+    ''' every row.
     ''' </summary>
     <Fact>
     Public Sub CsvRules()
@@ -110,9 +111,9 @@ Public Class MdbomTests
         Using f As New fmMain With {.CX = 3, .CY = 3}
             ReDim f.TXBASE(2, 2)
             f.TXBASE(0, 0) = "a" & vbCrLf & "b" : f.TXBASE(1, 0) = Nothing : f.TXBASE(2, 0) = " "
-            f.TXBASE(0, 1) = "c" : f.TXBASE(1, 1) = "d" : f.TXBASE(2, 1) = ""
+            f.TXBASE(0, 1) = "c" : f.TXBASE(1, 1) = "d,""e""" : f.TXBASE(2, 1) = ""
             f.ShowDialog()
-            Assert.Equal({"c,d", "ab,"}, File.ReadAllLines(csv))
+            Assert.Equal({"c,""d,""""e""""""", "ab,"}, File.ReadAllLines(csv))
             Assert.True(f.flg)
         End Using
     End Sub

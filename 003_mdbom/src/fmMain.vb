@@ -104,9 +104,14 @@ Public Class fmMain
                 For I As Integer = 0 To DataGridView1.Columns.Count - 1
 
                     ' An empty cell becomes an empty field, and a comma follows every column but
-                    ' the last. For example, "A", Nothing, "C" gives "A,,C".
+                    ' the last. For example, "A", Nothing, "C" gives "A,,C". A cell with a comma
+                    ' or a double quote is quoted, its quotes doubled: a,"b" gives "a,""b""".
                     If DataGridView1.Rows(J).Cells(I).Value IsNot Nothing Then
-                        LineTemp = LineTemp & DataGridView1.Rows(J).Cells(I).Value.ToString
+                        Dim CELLTX As String = DataGridView1.Rows(J).Cells(I).Value.ToString
+                        If CELLTX.Contains(",") OrElse CELLTX.Contains("""") Then
+                            CELLTX = """" & CELLTX.Replace("""", """""") & """"
+                        End If
+                        LineTemp = LineTemp & CELLTX
 
                         'コンマ区切り
                         If I <> DataGridView1.Columns.Count - 1 Then
