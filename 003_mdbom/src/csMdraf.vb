@@ -84,10 +84,10 @@ Public Class CsMdraf
         End If
 
         appPath = Key.GetValue("ExecPath")
+        Key.Close()
         If appPath Is Nothing Then
             Return (False)
         End If
-        Key.Close()
         '–¼‘O‚É“ü‚è‚MD‚ð‹N“®
         If (Shell("""" + appPath + "\MDrafSpr64.exe" + """", AppWinStyle.MinimizedFocus) = 0) Then
             Return (False)
@@ -701,8 +701,8 @@ Public Class CsMdraf
                         If I = 0 Then
                             bt4(I).P1.X = bT5(I).P1.X - bT5(I).W
                         ElseIf bT5.Length - 1 > I Then
-                            If bt4(I).P2.X < bT5(I).P1.X + (bT5(I + 1).W2 * 1) Then
-                                bt4(I).P2.X = bT5(I).P1.X + (bT5(I + 1).W2 * 1)
+                            If bt4(I).P2.X < bT5(I).P2.X + (bT5(I + 1).W2 * 1) Then
+                                bt4(I).P2.X = bT5(I).P2.X + (bT5(I + 1).W2 * 1)
                             End If
                         Else
                             If bt4(I).P2.X < bT5(I).P2.X + bT5(I).W Then

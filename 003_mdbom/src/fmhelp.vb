@@ -71,7 +71,7 @@ Public Class fmhelp
             ' and a 300 px bar, Left = r3.Left + 600 - 150.
             Left = r3.Left + (ww / 2) - (Width / 2)
 
-            Top = r3.Top
+            Top = r3.Top + 65
         End If
     End Sub
 

@@ -81,7 +81,7 @@ Public Class fmhelp
             ' Centres the form over the host's width. For example, Left 100, w 1000 and Width 200
             ' give 100 + 500 - 100 = 500; the "/" result is rounded back to Integer.
             Me.Left = rctWindow.Left + w / 2 - Me.Width / 2
-            Me.Top = rctWindow.Top
+            Me.Top = rctWindow.Top + 65
         End If
 
     End Sub
