@@ -55,33 +55,40 @@ Public Class CsMdraf
         mdkey = Registry.CurrentUser.OpenSubKey("Software\Mutoh\Spirit\2022\General", False)
         If Not mdkey Is Nothing Then
             GET_MDVER = "2022"
+            mdkey.Close()
         End If
         mdkey = Registry.CurrentUser.OpenSubKey("Software\Mutoh\Spirit\2023\General", False)
         If Not mdkey Is Nothing Then
             GET_MDVER = "2023"
+            mdkey.Close()
         End If
         mdkey = Registry.CurrentUser.OpenSubKey("Software\Mutoh\Spirit\2024\General", False)
         If Not mdkey Is Nothing Then
             GET_MDVER = "2024"
+            mdkey.Close()
         End If
         mdkey = Registry.CurrentUser.OpenSubKey("Software\Mutoh\Spirit\2025\General", False)
         If Not mdkey Is Nothing Then
             GET_MDVER = "2025"
+            mdkey.Close()
         End If
         mdkey = Registry.CurrentUser.OpenSubKey("Software\Mutoh\Spirit\2026\General", False)
         If Not mdkey Is Nothing Then
             GET_MDVER = "2026"
+            mdkey.Close()
         End If
         mdkey = Registry.CurrentUser.OpenSubKey("Software\Mutoh\Spirit\2027\General", False)
         If Not mdkey Is Nothing Then
             GET_MDVER = "2027"
+            mdkey.Close()
         End If
         mdkey = Registry.CurrentUser.OpenSubKey("Software\Mutoh\Spirit\2028\General", False)
         If Not mdkey Is Nothing Then
             GET_MDVER = "2028"
+            mdkey.Close()
         End If
-        ' Only the last key opened is closed here. When the 2028 key is absent, mdkey is Nothing
-        ' and Close throws; the Catch absorbs that.
+        ' Each key found is closed above, so closing the 2028 key again here does nothing. When it
+        ' is absent, mdkey is Nothing and Close throws; the Catch absorbs that.
         Try
             mdkey.Close()
         Catch ex As Exception
@@ -143,10 +150,10 @@ Public Class CsMdraf
             Return False
         End If
         Execath = mdkey.GetValue("ExecPath")
+        mdkey.Close()
         If Execath Is Nothing Then
             Return False
         End If
-        mdkey.Close()
         ' The path is wrapped in quotes so an ExecPath containing spaces still launches. A process
         ' ID of zero counts as a failure to start.
         If Shell("""" & Execath & "\MDrafSpr64.exe""") = 0 Then

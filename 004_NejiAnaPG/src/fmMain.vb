@@ -464,8 +464,9 @@ Public Class fmMain
             iCnt += 1
         Next
         ' Setting the index raises CB2_SelectedIndexChanged, which fills CB5. That raises
-        ' CB5_SelectedIndexChanged, which writes the standard D and D1 into TX2 and TX3.
-        CB2.SelectedIndex = iSelect
+        ' CB5_SelectedIndexChanged, which writes the standard D and D1 into TX2 and TX3. With no
+        ' sizes (ANASIZE.dat missing or empty) nothing is selected, and D and D1 are typed in.
+        If CB2.Items.Count > 0 Then CB2.SelectedIndex = iSelect
         ' This is set only after the cascade above, so a handler reading it sees False during the
         ' first fill.
         G_LOAD_S = True
@@ -515,6 +516,8 @@ Public Class fmMain
 
         e.Graphics.FillRectangle(wBrush, rect)
         e.Graphics.DrawRectangle(Pens.Black, rect)
+        wBrush.Dispose()
+        sFont.Dispose()
 
     End Sub
     Private Sub Draw_CB2(ByRef e As DrawItemEventArgs)
@@ -561,6 +564,7 @@ Public Class fmMain
 
         e.DrawFocusRectangle()
         sFont.Dispose()
+        sf.Dispose()
     End Sub
 
     Private Sub CB_Color1_DrawItem(sender As Object, e As DrawItemEventArgs) Handles CB_Color1.DrawItem
