@@ -260,6 +260,7 @@ Public Class CsMdraf
         AppObj.Visible = True
         If AppObj.cmdEnable = False Then
             MsgBox("M-Draf Spiritは、コマンドが実行できない状態にあります！！！", MsgBoxStyle.Critical, "文字入替")
+            Call MdrafEnable(False)
             Exit Sub
         End If
         DocObj = AppObj.ActiveDocument
@@ -278,11 +279,13 @@ Public Class CsMdraf
             Frm.Set_Help_TX("入替元文字列を持つ要素を指定して下さい。（右ボタンで終了）")
             Frm.Show()
             Try
-                ' OpGetPoint returns 1 for a picked point. Any other result ends the command and
-                ' re-locks through MdrafEnable(False).
+                ' OpGetPoint returns 1 for a picked point. Any other result, or an error, ends the
+                ' command and re-locks through MdrafEnable(False).
                 ReturnFlag = DocObj.OpGetPoint(before_Point.x, before_Point.y)
             Catch ex As Exception
                 Frm.Close()
+                DocObj.OpToDefault()
+                Call MdrafEnable(False)
                 Exit While
             End Try
             Frm.Close()
@@ -392,6 +395,7 @@ Public Class CsMdraf
                     afterFrm.Close()
                     ' An exception here leaves the whole command, while a right click only returns
                     ' to the source pick.
+                    Call MdrafEnable(False)
                     Exit Sub
                 End Try
                 afterFrm.Close()
