@@ -98,10 +98,10 @@ Public Class CsMdraf
         End If
 
         execpath = CStr(myRegKey.GetValue("ExecPath"))
+        myRegKey.Close()
         If execpath Is Nothing = True Then
             Return False
         End If
-        myRegKey.Close()
 
         'レジストリー から起動パスの読み込み 終了
         'タスク実行・マウス関数で操作できるようにする
@@ -229,7 +229,7 @@ Public Class CsMdraf
         Dim RET_T As String
 
 
-        If Kari_X = Kari_Y Then
+        If Math.Abs(Kari_X - Kari_Y) < NERZERO Then
             Return ""
 
         End If
@@ -372,7 +372,7 @@ Public Class CsMdraf
             Return ""
         End If
 
-        If Kari_X = Kari_Y Then
+        If Math.Abs(Kari_X - Kari_Y) < NERZERO Then
             Return ""
 
         End If
