@@ -49,9 +49,9 @@ Module MkitGlobal
     ''--------------------------------------------------------------------------
     Function GetAppObj() As Object
 
-        ' With no path, GetObject attaches to the running application instead of requesting a new
-        ' object of this class.
-        GetAppObj = GetObject(, "MDrafWin.Application")
+        ' With an empty path, GetObject requests a new object of this class instead of attaching
+        ' to a running one.
+        GetAppObj = GetObject("", "MDrafWin.Application")
 
     End Function
 

@@ -6,15 +6,8 @@ Imports System.Runtime.InteropServices
 
 <ProgId("MDrafWin.Application")>
 Public Class MDrafApplication
-    ''' <summary>
-    ''' False for an instance that GetObject("", ...) or CreateObject made: a new host with no
-    ''' document open. GetObject with no path gives the running host (see GetObjectPrefix).
-    ''' </summary>
-    Private Running As Boolean
-
     Public ReadOnly Property ActiveDocument As Object
         Get
-            If Not Running Then Return Nothing
             Return New Document
         End Get
     End Property
@@ -25,7 +18,7 @@ Public Class MDrafApplication
     ''' </summary>
     Friend Shared Function GetObjectPrefix(ByVal PathName As String, ByVal [Class] As String, ByRef __result As Object) As Boolean
         If PathName IsNot Nothing OrElse [Class] <> "MDrafWin.Application" OrElse User32.FindWindow("MDSpt04MainClass", Nothing) = 0 Then Return True
-        __result = New MDrafApplication With {.Running = True}
+        __result = New MDrafApplication
         Return False
     End Function
 
