@@ -135,7 +135,7 @@ Public Class CsMdraf
     Public Function Load() As Boolean
         Dim mdkey As RegistryKey
         Dim VerNO As String = ""
-        Dim Execath As String
+        Dim ExecPath As String
 
         ' Unlike GET_MDVER, this stops at the first hit, so the oldest of 2022 to 2024 is the one
         ' started. Later versions are not looked for.
@@ -149,14 +149,14 @@ Public Class CsMdraf
         If mdkey Is Nothing Then
             Return False
         End If
-        Execath = mdkey.GetValue("ExecPath")
+        ExecPath = mdkey.GetValue("ExecPath")
         mdkey.Close()
-        If Execath Is Nothing Then
+        If ExecPath Is Nothing Then
             Return False
         End If
         ' The path is wrapped in quotes so an ExecPath containing spaces still launches. A process
         ' ID of zero counts as a failure to start.
-        If Shell("""" & Execath & "\MDrafSpr64.exe""") = 0 Then
+        If Shell("""" & ExecPath & "\MDrafSpr64.exe""") = 0 Then
             Return False
         End If
         Return True

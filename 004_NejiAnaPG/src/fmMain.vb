@@ -422,21 +422,17 @@ Public Class fmMain
         CB_Line3.SelectedIndex = iItem
 
         ' NEJI_SIZE must be loaded before CB2 is built, because GET_SIZE_SS reads it.
-        Dim bX As Boolean = GET_NEJI_SIZE2()
+        GET_NEJI_SIZE2()
 
 
-        Dim str As String
-        str = cIniFile.GetINIString("SYSTEM", "LINE_LENG", G_INIFILE, "1.3")
-        TX1.Text = str
+        TX1.Text = cIniFile.GetINIString("SYSTEM", "LINE_LENG", G_INIFILE, "1.3")
 
         iItem = cIniFile.GetINIInt("SYSTEM", "CB3", G_INIFILE, 0)
         CB3.SelectedIndex = iItem
 
         CB4.Items.Clear()
-        Dim sStr As String
         For iX As Integer = 0 To 254
-            sStr = "L" & (iX + 1).ToString
-            CB4.Items.Add(sStr)
+            CB4.Items.Add("L" & (iX + 1).ToString)
         Next
         iItem = cIniFile.GetINIInt("SYSTEM", "CB4", G_INIFILE, 0)
         CB4.SelectedIndex = iItem
@@ -508,8 +504,7 @@ Public Class fmMain
         Dim sFont As Font
         sFont = New Font("MSゴシック", 8)
 
-        Dim sColor As String = sPRINT
-        e.Graphics.DrawString(sColor, sFont, Brushes.Black, 1, e.Bounds.Y + 1)
+        e.Graphics.DrawString(sPRINT, sFont, Brushes.Black, 1, e.Bounds.Y + 1)
 
         ' The swatch sits at a fixed x of 30, to the right of the label text.
         Dim rect As Rectangle = New Rectangle(30, e.Bounds.Y + 2, 40, 8)
@@ -530,7 +525,6 @@ Public Class fmMain
         sFont = New Font("MSゴシック", 8)
         Dim sf As New StringFormat
         Dim str As String = ""
-        Dim iSel As Integer = e.Index
         Select Case e.Index
             Case 0 : str = "実線"
             Case 1 : str = "短破線"
@@ -555,7 +549,7 @@ Public Class fmMain
 
         Dim wPen As New Pen(Color.Black, 0.0)
         ' Indexes 8 to 15 and -1 leave the pen solid, because SET_LINE_TYPE has no case for them.
-        SET_LINE_TYPE(wPen, iSel)
+        SET_LINE_TYPE(wPen, e.Index)
         Dim sH As Single = e.Bounds.Height / 2
         ' The sample line starts 4 pixels after the measured text and stops 5 pixels before the
         ' right edge.
@@ -605,7 +599,7 @@ Public Class fmMain
         End Select
         Return True
     End Function
-    Private Sub ComboBox1_DrawItem(sender As Object, e As DrawItemEventArgs) Handles CB_Line1.DrawItem
+    Private Sub CB_Line1_DrawItem(sender As Object, e As DrawItemEventArgs) Handles CB_Line1.DrawItem
         Draw_CB2(e)
     End Sub
 
@@ -663,7 +657,6 @@ Public Class fmMain
     End Sub
 
     Private Sub CB2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CB2.SelectedIndexChanged
-        Dim iIndex As Integer = CB2.SelectedIndex
         Dim str As String = CB2.Text.Trim
         Dim lstDb As New List(Of Double)
         ' CB5 is rebuilt only when the size has pitches. Otherwise it keeps the previous size's
@@ -705,8 +698,7 @@ Public Class fmMain
         If Not (sLINE >= LINE_MIN And sLINE <= LINE_MAX) Then
             MsgBox("はみ出し線長は、1 以上 1.0E+15 の範囲で入力してください。 ", MsgBoxStyle.Critical, "カスタムコマンド")
             ' The last saved length is restored; the fallback here is 1.2.
-            Dim wLine As String = cIniFile.GetINIString("SYSTEM", "LINE_LENG", G_INIFILE, 1.2)
-            TX1.Text = wLine
+            TX1.Text = cIniFile.GetINIString("SYSTEM", "LINE_LENG", G_INIFILE, 1.2)
             TX1.SelectAll()
             Exit Sub
         End If
@@ -791,16 +783,16 @@ Public Class fmMain
         Dim iTrim As Integer = CB1.SelectedIndex
         ' The drawing side numbers colours, line types and pens from 1, so each list index is
         ' shifted. For example, colour index 8 (Y1) is sent as 9.
-        Dim iCOLOR9 As Integer = CB_Color1.SelectedIndex + 1
-        Dim iCOLOR10 As Integer = CB_Color2.SelectedIndex + 1
+        Dim iCOLOR1 As Integer = CB_Color1.SelectedIndex + 1
+        Dim iCOLOR2 As Integer = CB_Color2.SelectedIndex + 1
         Dim iCOLOR3 As Integer = CB_Color3.SelectedIndex + 1
-        Dim iLINE5 As Integer = CB_Line1.SelectedIndex + 1
-        Dim iLINE6 As Integer = CB_Line2.SelectedIndex + 1
-        Dim iLINE7 As Integer = CB_Line3.SelectedIndex + 1
+        Dim iLINE1 As Integer = CB_Line1.SelectedIndex + 1
+        Dim iLINE2 As Integer = CB_Line2.SelectedIndex + 1
+        Dim iLINE3 As Integer = CB_Line3.SelectedIndex + 1
         Dim iPEN1 As Integer = CB_Pen1.SelectedIndex + 1
         Dim iPEN2 As Integer = CB_Pen2.SelectedIndex + 1
         Dim iPEN3 As Integer = CB_Pen3.SelectedIndex + 1
-        Dim dtari As Double = Convert.ToDouble(TX1.Text)
+        Dim dL_LEN As Double = Convert.ToDouble(TX1.Text)
         ' 0 places the hole on the current layer; 1 uses the layer chosen in CB4.
         Dim isystem As Integer = CB3.SelectedIndex
         ' Index 0 to 254 maps to layers L1 to L255.
@@ -809,13 +801,13 @@ Public Class fmMain
         ' The block name cannot keep the size's dot. For example, "M2.5" gives the block name "ネジ穴
         ' M2_5".
         Dim wPath As String = CB2.Text.Replace(".", "_")
-        Dim wADD_BLOck As String = "ネジ穴 " + wPath
+        Dim wADD_BLOCK As String = "ネジ穴 " + wPath
         ' The form is TopMost. It is hidden while DRAW_ANA works in the drawing application and
         ' shown again afterwards.
         Me.Hide()
 
-        cMdraf.DRAW_ANA(iTrim, sTanic, sTanic1, dtari, iCOLOR9, iCOLOR10, iCOLOR3, iPEN1, iPEN2, iPEN3, iLINE5, iLINE6, iLINE7,
-                        isystem, ilayer, wADD_BLOck)
+        cMdraf.DRAW_ANA(iTrim, sTanic, sTanic1, dL_LEN, iCOLOR1, iCOLOR2, iCOLOR3, iPEN1, iPEN2, iPEN3, iLINE1, iLINE2, iLINE3,
+                        isystem, ilayer, wADD_BLOCK)
         Me.Show()
 
     End Sub
