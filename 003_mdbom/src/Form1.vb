@@ -48,7 +48,7 @@ Public Class Form1
 
         Dim i As Integer
         Dim IdxNo As Integer
-        Dim mDB As Object
+        Dim mEnt As Object
         Dim RSLT As Boolean
 
         IdxNo = -1
@@ -56,18 +56,18 @@ Public Class Form1
         If Cnt > 0 Then
             For i = 0 To Cnt - 1
                 IdxNo = EntIdx.GetAt(i)
-                mDB = DB.GetEntObjAt(IdxNo)
+                mEnt = DB.GetEntObjAt(IdxNo)
 
                 ' Clearing the selection first makes each separate-symbol command act on this one
                 ' entity only.
                 DB.SelOffAll()
-                RSLT = DB.SelOnEnt(IdxNo) '--(3)
+                RSLT = DB.SelOnEnt(IdxNo)
 
                 If RSLT Then
                     Dim RTN As Boolean
                     RTN = DB.CmdSseprSymb()
 
-                End If '--(4)
+                End If
             Next i
         End If
         ' Redraw once after all entities are processed, then return the CAD to its default

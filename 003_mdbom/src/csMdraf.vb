@@ -42,9 +42,7 @@ Public Class CsMdraf
     ''' instead of creating a new one. Every member below uses the late-bound result.
     ''' </summary>
     Public Function GetAppObj()
-        Dim mdApp
-        mdApp = GetObject(, "MDrafWin.Application")
-        Return mdApp
+        Return GetObject(, "MDrafWin.Application")
     End Function
     ''' <summary>
     ''' Truncates X at s places. s &gt; 0 keeps s decimals, and s &lt;= 0 clears the lowest |s|
@@ -508,14 +506,10 @@ Public Class CsMdraf
                 If I = 0 Then
                     MX = bT(I).X
                     MY = bT(I).Y
-                    Dim TT As bText2
-                    TT = bT(I)
                     MH = bT(I).H
                 Else
                     If MX > bT(I).X Then
                         MX = bT(I).X
-                        Dim TT As bText2
-                        TT = bT(I)
                     End If
                     If MY > bT(I).Y Then
                         MY = bT(I).Y

@@ -32,14 +32,14 @@ Public Class fmMain
             ' Only this first row is dropped when every cell is Nothing or blank. All other rows
             ' are added even if empty.
             If J = CY - 1 Then
-                Dim F_EmptyRow As Boolean = False
+                Dim F_HasText As Boolean = False
                 For M As Integer = 0 To CELLVAL.Length - 1
                     If (CELLVAL(M) IsNot Nothing) AndAlso CELLVAL(M).Trim <> "" Then
-                        F_EmptyRow = True
+                        F_HasText = True
                         Exit For
                     End If
                 Next
-                If F_EmptyRow Then
+                If F_HasText Then
                     DataGridView1.Rows.Add(CELLVAL)
                 End If
             Else

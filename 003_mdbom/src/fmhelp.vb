@@ -58,10 +58,10 @@ Public Class fmhelp
         If 0 <> hdl Then
             ' The bar is placed relative to the MDI client area, while its width for centering
             ' comes from the whole main window.
-            Dim hwRead = FindWindowEx(hdl, 0, "MDIClient", vbNullString)
+            Dim hwClient = FindWindowEx(hdl, 0, "MDIClient", vbNullString)
             GetWindowRect(hdl, r2)
             Dim r3 As Rect
-            GetWindowRect(hwRead, r3)
+            GetWindowRect(hwClient, r3)
 
             Width = LA_TEXT.Width + 20
             Top = r3.Top + 65
