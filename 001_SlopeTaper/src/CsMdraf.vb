@@ -40,19 +40,13 @@ Public Class CsMdraf
     Public G_ww As Double = 0
 
 #Disable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
     ''' <summary>
     ''' The host object is late-bound, so every member call on it is resolved at run time.
     ''' </summary>
     Public Function GetAppObj()
-        Dim app As Object
-        app = GetObject(, "MDrafWin.Application")
-        GetAppObj = app
+        GetAppObj = GetObject(, "MDrafWin.Application")
     End Function
 #Enable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
 
     ''' <summary>
     ''' Truncates X downward by place: s &gt; 0 keeps s decimals, s &lt;= 0 clears -s integer
@@ -81,8 +75,6 @@ Public Class CsMdraf
         RoundDown = Kari
     End Function
 
-#Disable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
     ''' <summary>
     ''' Returns False if the registry key or ExecPath is missing; otherwise launches the host
@@ -114,8 +106,6 @@ Public Class CsMdraf
 
     End Function
 #Enable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
 
     ''' <summary>
     ''' Lock(True) must be paired with Lock(False), or the host stays disabled.
@@ -219,17 +209,17 @@ Public Class CsMdraf
         Dim v3s As mVecCalc.Vector
         Dim v3e As mVecCalc.Vector
 
-        Dim Kari_X As Double
-        Kari_X = rv2._kVecCalcPerLin(v1s, v1e, v2s, v3s)
+        Dim Kari_S As Double
+        Kari_S = rv2._kVecCalcPerLin(v1s, v1e, v2s, v3s)
 
-        Dim Kari_Y As Double
-        Kari_Y = rv2._kVecCalcPerLin(v1s, v1e, v2e, v3e)
+        Dim Kari_E As Double
+        Kari_E = rv2._kVecCalcPerLin(v1s, v1e, v2e, v3e)
 
 
         Dim RET_T As String
 
 
-        If Math.Abs(Kari_X - Kari_Y) < NERZERO Then
+        If Math.Abs(Kari_S - Kari_E) < NERZERO Then
             Return ""
 
         End If
@@ -241,7 +231,7 @@ Public Class CsMdraf
 
         RET_T = ""
 
-        If Kari_X > Kari_Y Then
+        If Kari_S > Kari_E Then
             Dim v3p As mVecCalc.Vector
             wup = rv2._kVecCalcPerLin(v2s, v3s, v2e, v3p)
             wdn = 0
@@ -276,7 +266,6 @@ Public Class CsMdraf
 
         Else
             Dim v3e2 As mVecCalc.Vector
-            Dim v3s2 As mVecCalc.Vector
             Dim wup2 As Double
             Dim wdn2_2 As Double
             Dim wdn3_2 As Double
@@ -345,11 +334,11 @@ Public Class CsMdraf
         Dim v3s As mVecCalc.Vector
         Dim v3e As mVecCalc.Vector
 
-        Dim Kari_X As Double
-        Kari_X = rv2._kVecCalcPerLin(v1s, v1e, v2s, v3s)
+        Dim Kari_S As Double
+        Kari_S = rv2._kVecCalcPerLin(v1s, v1e, v2s, v3s)
 
-        Dim Kari_Y As Double
-        Kari_Y = rv2._kVecCalcPerLin(v1s, v1e, v2e, v3e)
+        Dim Kari_E As Double
+        Kari_E = rv2._kVecCalcPerLin(v1s, v1e, v2e, v3e)
 
         Dim CrsSub As mCalCrs
         CrsSub = New mCalCrs
@@ -372,7 +361,7 @@ Public Class CsMdraf
             Return ""
         End If
 
-        If Math.Abs(Kari_X - Kari_Y) < NERZERO Then
+        If Math.Abs(Kari_S - Kari_E) < NERZERO Then
             Return ""
 
         End If
@@ -384,7 +373,7 @@ Public Class CsMdraf
         Dim RET_T As String
         RET_T = ""
 
-        If Kari_X > Kari_Y Then
+        If Kari_S > Kari_E Then
             Dim v3p As mVecCalc.Vector
             wup = rv2._kVecCalcPerLin(v2s, v3s, v2e, v3p)
             wdn = 0
@@ -421,7 +410,6 @@ Public Class CsMdraf
 
         Else
             Dim v3e2 As mVecCalc.Vector
-            Dim v3s2 As mVecCalc.Vector
             Dim wup2 As Double
             Dim wdn2_2 As Double
             Dim wdn3_2 As Double
@@ -464,8 +452,6 @@ Public Class CsMdraf
     End Function
 
 #Disable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
     Public Function DRAW_Taper() As Boolean
         Dim MDApp As Object = GetAppObj()
         Dim MDDoc As Object = MDApp.ActiveDocument
@@ -487,8 +473,6 @@ Public Class CsMdraf
         Return True
     End Function
 #Enable Warning BC42105 ' 関数は、すべてのコード パスで値を返すとは限りません。
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
 
     ''' <summary>
     ''' simP1 is reset to the origin by each non-empty Calc_TX or Calc_TX2 result; simP2 and simP3
