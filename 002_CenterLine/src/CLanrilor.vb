@@ -6,11 +6,11 @@ Class CLanrilor
 
     Private Structure rect
 
-        Dim Left_Renamed As Integer
+        Dim Left As Integer
 
         Dim Top As Integer
 
-        Dim Right_Renamed As Integer
+        Dim Right As Integer
 
         Dim Bottom As Integer
 
