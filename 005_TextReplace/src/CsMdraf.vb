@@ -233,8 +233,8 @@ Public Class CsMdraf
     Public Sub TextReplace()
 
         Dim ReturnFlag As Short
-        Dim Pt_Count As Integer
-        Dim Line_Count As Integer
+        Dim Pt_EntID As Integer
+        Dim Line_EntID As Integer
         Dim Pts(10) As Double
         Dim Wk_Pts(4) As Double
         Dim beforeEntID As Integer
@@ -307,13 +307,13 @@ Public Class CsMdraf
             FindBeforeEnt_String.Const = 1
             ' Two searches run with filters 10 and 42. Each returns an entity index, or a negative
             ' number when nothing is found.
-            Pt_Count = DbObj.FindEntPoint(FindBeforeEnt_String, 10, Pts)
+            Pt_EntID = DbObj.FindEntPoint(FindBeforeEnt_String, 10, Pts)
             '入替元の文字列を持つ引出線を探す
             FindBeforeEnt_String = DbObj.NewEntAttr
             FindBeforeEnt_String.Const = 1
-            Line_Count = DbObj.FindEntPoint(FindBeforeEnt_String, 42, Pts)
+            Line_EntID = DbObj.FindEntPoint(FindBeforeEnt_String, 42, Pts)
 
-            If (Pt_Count < 0 And Line_Count < 0) Then
+            If (Pt_EntID < 0 And Line_EntID < 0) Then
                 MsgBox("文字列を持つ対象の要素が見つかりませんでした。", MsgBoxStyle.Exclamation, "文字入替")
                 Continue While
             End If
@@ -322,14 +322,14 @@ Public Class CsMdraf
             beforeEntID = -1
             Hit_Flg = False
             'バルーン、立ち消えて線、フリーフェイスの場合
-            If Pt_Count >= 0 Then
-                beforeEnt = DbObj.GetEntObjAt(Pt_Count)
+            If Pt_EntID >= 0 Then
+                beforeEnt = DbObj.GetEntObjAt(Pt_EntID)
                 beforeEnt.GetTextBox(Wk_Pts)
                 ' Being found is not enough: the pick must lie inside the text box, which is
                 ' inclusive from (Wk_Pts(0),Wk_Pts(1)) to (Wk_Pts(2),Wk_Pts(3)).
                 If before_Point.x >= Wk_Pts(0) And before_Point.x <= Wk_Pts(2) And before_Point.y >= Wk_Pts(1) And before_Point.y <= Wk_Pts(3) Then
                     ReturnFlag = beforeEnt.GetPoints(Pts)
-                    beforeEntID = Pt_Count
+                    beforeEntID = Pt_EntID
                     it.x = Pts(0)
                     it.y = Pts(1)
                     ' beforeTextFlag decides which kind the second pick must match. It is 10 for a
@@ -339,8 +339,8 @@ Public Class CsMdraf
                 End If
             End If
             '引出線が選択された場合
-            If Line_Count >= 0 Then
-                afterEnt = DbObj.GetEntObjAt(Line_Count)
+            If Line_EntID >= 0 Then
+                afterEnt = DbObj.GetEntObjAt(Line_EntID)
                 afterEnt.GetTextBox(Wk_Pts)
                 Ent_Type = afterEnt.EntType
                 If before_Point.x >= Wk_Pts(0) And before_Point.x <= Wk_Pts(2) And before_Point.y >= Wk_Pts(1) And before_Point.y <= Wk_Pts(3) Then
@@ -353,7 +353,7 @@ Public Class CsMdraf
                     ' its offset from the pick is strictly smaller. A tie keeps the first hit.
                     If Hit_Flg = False Then
                         Hit_Flg = True
-                        beforeEntID = Line_Count
+                        beforeEntID = Line_EntID
                         it = ib
                         beforeTextFlag = afterEnt.EntType
                     Else
@@ -362,7 +362,7 @@ Public Class CsMdraf
                         Dim t As Vector
                         t = mdsVclcSubVec(ib, before_Point)
                         If mdsVclcVecLeng(t) < mdsVclcVecLeng(b) Then
-                            beforeEntID = Line_Count
+                            beforeEntID = Line_EntID
                             it = ib
                             beforeTextFlag = afterEnt.EntType
                         End If
@@ -412,16 +412,16 @@ Public Class CsMdraf
                 '選択されたものが文字を持つエンティティの場合-----------------
                 If beforeTextFlag = 10 Then
                     '文字列を持つエンティティを探す
-                    Pt_Count = DbObj.FindEntPoint(FindBeforeEnt_String, 10, Pts)
-                    If Pt_Count < 0 Then
+                    Pt_EntID = DbObj.FindEntPoint(FindBeforeEnt_String, 10, Pts)
+                    If Pt_EntID < 0 Then
                         MsgBox("文字列を持つ対象の要素が見つかりませんでした。", MsgBoxStyle.Exclamation, "文字入替")
                         Continue Do
                     End If
-                    beforeEnt = DbObj.GetEntObjAt(Pt_Count)
+                    beforeEnt = DbObj.GetEntObjAt(Pt_EntID)
                     beforeEnt.GetTextBox(Wk_Pts)
                     If before_Point.x >= Wk_Pts(0) And before_Point.x <= Wk_Pts(2) And before_Point.y >= Wk_Pts(1) And before_Point.y <= Wk_Pts(3) Then
                         ReturnFlag = beforeEnt.GetPoints(Pts)
-                        afterEntID = Pt_Count
+                        afterEntID = Pt_EntID
                         If beforeTextFlag = 10 Then
                             after_Point.x = Pts(0)
                             after_Point.y = Pts(1)
@@ -430,12 +430,12 @@ Public Class CsMdraf
                     '選択されたものが文字付き引出線の場合---------------------------
                 ElseIf beforeTextFlag = 22 Then
                     '引出線を探す
-                    Line_Count = DbObj.FindEntPoint(FindBeforeEnt_String, 42, Pts)
-                    If Line_Count < 0 Then
+                    Line_EntID = DbObj.FindEntPoint(FindBeforeEnt_String, 42, Pts)
+                    If Line_EntID < 0 Then
                         MsgBox("文字列を持つ対象の要素が見つかりませんでした。", MsgBoxStyle.Exclamation, "文字入替")
                         Continue Do
                     End If
-                    afterEnt = DbObj.GetEntObjAt(Line_Count)
+                    afterEnt = DbObj.GetEntObjAt(Line_EntID)
                     Ent_Type = afterEnt.EntType
                     afterEnt.GetTextBox(Wk_Pts)
                     If before_Point.x >= Wk_Pts(0) And before_Point.x <= Wk_Pts(2) And before_Point.y >= Wk_Pts(1) And before_Point.y <= Wk_Pts(3) Then
@@ -444,21 +444,21 @@ Public Class CsMdraf
                             Continue Do
                         End If
                         ReturnFlag = afterEnt.GetPoints(Pts)
-                        afterEntID = Line_Count
+                        afterEntID = Line_EntID
                         after_Point.x = Pts(2)
                         after_Point.y = Pts(3)
                     End If
                 Else
                     '引出線を探す
-                    Line_Count = DbObj.FindEntPoint(FindBeforeEnt_String, 42, Pts)
-                    If Line_Count < 0 Then
+                    Line_EntID = DbObj.FindEntPoint(FindBeforeEnt_String, 42, Pts)
+                    If Line_EntID < 0 Then
                         MsgBox("文字列を持つ対象の要素が見つかりませんでした。", MsgBoxStyle.Exclamation, "文字入替")
                         Continue Do
                     End If
 
                     '文字列のあるエンティティを探す
-                    If Line_Count >= 0 Then
-                        beforeEnt = DbObj.GetEntObjAt(Line_Count)
+                    If Line_EntID >= 0 Then
+                        beforeEnt = DbObj.GetEntObjAt(Line_EntID)
                         beforeEnt.GetTextBox(Wk_Pts)
                         If before_Point.x >= Wk_Pts(0) And before_Point.x <= Wk_Pts(2) And before_Point.y >= Wk_Pts(1) And before_Point.y <= Wk_Pts(3) Then
                             ' Any other filter-42 source rejects a target with EntType 22.
@@ -467,7 +467,7 @@ Public Class CsMdraf
                                 Continue Do
                             End If
                             ReturnFlag = beforeEnt.GetPoints(Pts)
-                            afterEntID = Line_Count
+                            afterEntID = Line_EntID
                             after_Point.x = Pts(2)
                             after_Point.y = Pts(3)
                         End If
