@@ -31,9 +31,7 @@ Public Class fmMain
 
             Kari3 = objR.Round4(MdMain.G_RETD / MdMain.G_DIST, 3)
 
-            Dim wStrp1 As String
-            wStrp1 = "1:" + Kari3.ToString
-            TX1.Text = wStrp1
+            TX1.Text = "1:" + Kari3.ToString
         End If
 
     End Sub
@@ -47,9 +45,7 @@ Public Class fmMain
             ' Taper halves the slope: G_RETD = 10 and G_DIST = 2 give slope "1:5" and taper
             ' "1:2.5".
             Kari3 = objR.Round4(MdMain.G_RETD / (MdMain.G_DIST * 2), 3)
-            Dim wStrp1 As String
-            wStrp1 = "1:" + Kari3.ToString
-            TX1.Text = wStrp1
+            TX1.Text = "1:" + Kari3.ToString
         End If
     End Sub
 End Class

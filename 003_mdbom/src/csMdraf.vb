@@ -482,12 +482,8 @@ Public Class CsMdraf
                     ReDim P2(1)
                     Dim rb As Boolean
                     rb = mdDB.GetSelRect(P1, P2)
-                    Dim XX As Double
-                    Dim YY As Double
-                    XX = (P1(0) + P2(0)) / 2
-                    YY = (P1(1) + P2(1)) / 2
-                    bT(UB).X = XX
-                    bT(UB).Y = YY
+                    bT(UB).X = (P1(0) + P2(0)) / 2
+                    bT(UB).Y = (P1(1) + P2(1)) / 2
                     bT(UB).P1.X = P1(0)
                     bT(UB).P1.Y = P1(1)
                     bT(UB).P2.X = P2(0)
@@ -912,12 +908,8 @@ Public Class CsMdraf
                     ReDim P2(1)
                     Dim rb As Boolean
                     rb = mdDB.GetSelRect(P1, P2)
-                    Dim XX As Double
-                    Dim YY As Double
-                    XX = (P1(0) + P2(0)) / 2
-                    YY = (P1(1) + P2(1)) / 2
-                    bT(UB).X = XX
-                    bT(UB).Y = YY
+                    bT(UB).X = (P1(0) + P2(0)) / 2
+                    bT(UB).Y = (P1(1) + P2(1)) / 2
                 End If
                 '///////////
                 UB = UB + 1
@@ -1175,10 +1167,6 @@ Public Class CsMdraf
                             ReDim P2(1)
                             Dim rb As Boolean
                             rb = mdDB.GetSelRect(P1, P2)
-                            Dim XX As Double
-                            Dim YY As Double
-                            XX = (P1(0) + P2(0)) / 2
-                            YY = (P1(1) + P2(1)) / 2
 
 
                             Dim mve As New mVecCalc
@@ -1188,8 +1176,8 @@ Public Class CsMdraf
 
                             Dim vec2 As mVecCalc.Vector
 
-                            vec2.X = XX
-                            vec2.Y = YY
+                            vec2.X = (P1(0) + P2(0)) / 2
+                            vec2.Y = (P1(1) + P2(1)) / 2
 
                             Dim dstL As Double = 0
                             If mve._kVecCalcDist(Vec1, vec2, dstL) Then
