@@ -97,7 +97,7 @@ Public Class CsMdraf
 
         'レジストリー から起動パスの読み込み 終了
         'タスク実行・マウス関数で操作できるようにする
-        If Shell(ChrW(&H22) + execpath + "\MDrafSpr64.exe" + ChrW(&H22), AppWinStyle.MinimizedFocus) = 0 Then
+        If Shell(ControlChars.Quote + execpath + "\MDrafSpr64.exe" + ControlChars.Quote, AppWinStyle.MinimizedFocus) = 0 Then
             ' The host path is quoted so an ExecPath with spaces stays one argument. A zero task
             ' ID counts as failure.
             Return False
