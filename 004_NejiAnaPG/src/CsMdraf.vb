@@ -87,13 +87,6 @@ Public Class CsMdraf
             GET_MDVER = "2028"
             mdkey.Close()
         End If
-        ' Each key found is closed above, so closing the 2028 key again here does nothing. When it
-        ' is absent, mdkey is Nothing and Close throws; the Catch absorbs that.
-        Try
-            mdkey.Close()
-        Catch ex As Exception
-
-        End Try
     End Function
     Public Function GET_Active_Ver() As String
         'マルチ起動版で、アクテイブなMDrafSpr.WinのVerを取得
